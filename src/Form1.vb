@@ -1242,7 +1242,7 @@ Public Class Form1
             lblOverload.Text = "Overload = Max"
         Else
             Dim Idx As Integer = 0
-            While (Idx <= 4 AndAlso WeightData(Idx).Item("AtoD") <> "Not Set" AndAlso Val(WeightData(Idx).Item("AtoD")) <> TripPoint)
+            While (Idx <= 4 AndAlso WeightData.Rows(Idx).Item("AtoD") <> "Not Set" AndAlso Val(WeightData.Rows(Idx).Item("AtoD")) <> TripPoint)
                 Idx += 1
             End While
 
@@ -1676,17 +1676,17 @@ Public Class Form1
                         ' aborted.
                         Multiplier = &HFFFF
                         For I = 0 To 4
-                            If WeightData(I).Item("Multiplier") <> "Not Set" Then
-                                Multiplier = Val(WeightData(I).Item("Multiplier"))
+                            If WeightData.Rows(I).Item("Multiplier") <> "Not Set" Then
+                                Multiplier = Val(WeightData.Rows(I).Item("Multiplier"))
                             End If
-                            If WeightData(I).Item("AtoD") = "Not Set" OrElse
-                                WeightData(I).Item("Multiplier") = "Not Set" OrElse
-                                WeightData(I).Item("Multiplier") = 0 OrElse WeightData(I).Item("Multiplier") = &HFFFF Then
+                            If WeightData.Rows(I).Item("AtoD") = "Not Set" OrElse
+                                WeightData.Rows(I).Item("Multiplier") = "Not Set" OrElse
+                                WeightData.Rows(I).Item("Multiplier") = 0 OrElse WeightData.Rows(I).Item("Multiplier") = &HFFFF Then
 
                                 If Multiplier <= 0 OrElse Multiplier = &HFFFF Then
                                     For J = I To 4
-                                        If WeightData(J).Item("Multiplier") <> "Not Set" Then
-                                            Multiplier = Val(WeightData(J).Item("Multiplier"))
+                                        If WeightData.Rows(J).Item("Multiplier") <> "Not Set" Then
+                                            Multiplier = Val(WeightData.Rows(J).Item("Multiplier"))
                                         End If
                                     Next
                                     If Multiplier <= 0 OrElse Multiplier = &HFFFF Then
@@ -1696,20 +1696,20 @@ Public Class Form1
                                     End If
                                 End If
 
-                                WeightData(I).Item("Multiplier") = Format(Multiplier, "")
+                                WeightData.Rows(I).Item("Multiplier") = Format(Multiplier, "")
 
                                 ' Calculate the A/D figure for each point with unknown calibration values
                                 If I = 0 Then
                                     ' The first row is extrapolated from the zero offset and later
                                     ' rows from the row before. Results are capped at 0x3FF, the
                                     ' 10-bit A/D maximum.
-                                    Dim AtoD As Integer = Int(ZeroOffset + (Val(WeightData(I).Item("Weight")) * 32768 / Multiplier))
+                                    Dim AtoD As Integer = Int(ZeroOffset + (Val(WeightData.Rows(I).Item("Weight")) * 32768 / Multiplier))
                                     If AtoD > &H3FF Then AtoD = &H3FF
-                                    WeightData(I).Item("AtoD") = AtoD
+                                    WeightData.Rows(I).Item("AtoD") = AtoD
                                 Else
-                                    Dim AtoD = Int(WeightData(I - 1).Item("AtoD") + ((Val(WeightData(I).Item("Weight")) - Val(WeightData(I - 1).Item("Weight"))) * 32768 / Multiplier))
+                                    Dim AtoD = Int(WeightData.Rows(I - 1).Item("AtoD") + ((Val(WeightData.Rows(I).Item("Weight")) - Val(WeightData.Rows(I - 1).Item("Weight"))) * 32768 / Multiplier))
                                     If AtoD > &H3FF Then AtoD = &H3FF
-                                    WeightData(I).Item("AtoD") = AtoD
+                                    WeightData.Rows(I).Item("AtoD") = AtoD
                                 End If
 
                             End If
