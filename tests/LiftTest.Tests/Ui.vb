@@ -4,23 +4,26 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Runs a job through the program's own Form1, the default instance that My.Application shows,
-''' on a thread of its own, and pumps its messages while waiting.
+''' on a thread of its own with the dialogs it opens answered, and pumps its messages while
+''' waiting.
 ''' </summary>
 Public Module Ui
 
-    Public Sub WithForm(ByVal Job As Action(Of LiftTest.Form1))
+    Public Sub WithForm(ByVal Job As Action(Of LiftTest.Form1, Dialogs))
         Dim Failure As Runtime.ExceptionServices.ExceptionDispatchInfo = Nothing
         Dim Runner As New Thread(
             Sub()
                 Try
                     Dim Main As LiftTest.Form1 = LiftTest.My.Forms.Form1
-                    Main.Show()
-                    Try
-                        Job(Main)
-                    Finally
-                        Main.Close()
-                        Pump(100)
-                    End Try
+                    Using Boxes As New Dialogs()
+                        Main.Show()
+                        Try
+                            Job(Main, Boxes)
+                        Finally
+                            Main.Close()
+                            Pump(100)
+                        End Try
+                    End Using
                 Catch ex As Exception
                     Failure = Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex)
                 End Try
@@ -58,32 +61,37 @@ End Module
 ''' <summary>
 ''' Answers, from a WinForms timer, the dialogs that a job opens: each message box with the next
 ''' DialogResult queued (OK when none is), each file dialog with the next file name queued, and
-''' any other dialog with the next Action queued. Seen holds every message box's text.
+''' any other dialog with the next Action queued. Seen holds every message box's text, and a
+''' line for a dialog that could not be answered.
 ''' </summary>
 Public Class Dialogs
     Implements IDisposable
 
     Public ReadOnly Seen As New List(Of String)
     ReadOnly Replies As New Queue(Of Object)
+    ReadOnly Answered As New HashSet(Of Form)
     ReadOnly Ticker As New Windows.Forms.Timer With {.Interval = 50}
 
-    Public Sub New(ByVal ParamArray Answers() As Object)
-        For Each Reply In Answers
-            Replies.Enqueue(Reply)
-        Next
+    Public Sub New()
         AddHandler Ticker.Tick, AddressOf Answer
         Ticker.Start()
     End Sub
 
+    Public Sub Reply(ByVal ParamArray Answers() As Object)
+        For Each Given In Answers
+            Replies.Enqueue(Given)
+        Next
+    End Sub
+
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each Open As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not Open.Visible OrElse TypeOf Open Is LiftTest.Form1 Then Continue For
+            If Not Open.Visible OrElse TypeOf Open Is LiftTest.Form1 OrElse Not Answered.Add(Open) Then Continue For
             Dim Reply As Object = If(Replies.Count > 0, Replies.Dequeue(), DialogResult.OK)
             Try
                 Select Case Open.GetType().Name
                     Case "MessageBoxForm"
                         Seen.Add(Open.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Open))
-                        Controls(Open).OfType(Of Button).First(Function(B) B.DialogResult = Reply).PerformClick()
+                        Open.DialogResult = Reply
                     Case "DialogForm"
                         Controls(Open).OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = Reply
                         Controls(Open).OfType(Of Button).First(Function(B) B.Text.Contains("Open") OrElse B.Text.Contains("Save")).PerformClick()

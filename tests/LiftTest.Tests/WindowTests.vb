@@ -5,9 +5,8 @@ Public Class WindowTests
 
     <Fact>
     Public Sub StartsDisconnectedListingPortsAndKeepsSettings()
-        LiftTest.My.Settings.Units = "kg"
         WithForm(
-            Sub(Main)
+            Sub(Main, Boxes)
                 Assert.Equal("Disconnected", StatusAfter(Main, "Disconnected"))
                 Assert.Equal("Connect", Main.btnConnect.Text)
                 Assert.False(Main.btnRelease.Enabled)
@@ -19,11 +18,14 @@ Public Class WindowTests
                 Main.cbAutoComm.Checked = False
             End Sub)
 
-        ' What the first run saves comes back, a setting read at its default included.
+        ' What the first run saves comes back, a setting read at its default included. The test
+        ' host's settings file is found by a mark saved in it, and removed to make a first run.
         Dim Saved As New LiftTest.My.MySettings()
+        Dim Mark As String = Guid.NewGuid().ToString()
+        Saved.CommPort = Mark
         Saved.Save()
         Dim Store As New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData))
-        Store.GetFiles("user.config", SearchOption.AllDirectories).OrderBy(Function(F) F.LastWriteTimeUtc).Last().Delete()
+        Store.GetFiles("user.config", SearchOption.AllDirectories).Single(Function(F) File.ReadAllText(F.FullName).Contains(Mark)).Delete()
         Saved = New LiftTest.My.MySettings()
         Assert.Equal("kg", Saved.Units)
         Saved.CommPort = "/dev/ttyUSB0"
@@ -33,29 +35,26 @@ Public Class WindowTests
         Assert.Equal("kg", Loaded.Units)
     End Sub
 
+    Shared Function Units(ByVal Choice As String, ByVal Button As String) As Action(Of Form)
+        Return Sub(Options)
+                   CType(Options, LiftTest.dlgOptions).cbUnits.SelectedItem = Choice
+                   CType(Options.Controls(Button), Button).PerformClick()
+               End Sub
+    End Function
+
     <Fact>
     Public Sub OptionsChangesTheUnitsShown()
         LiftTest.My.Settings.Units = "kg"
         WithForm(
-            Sub(Main)
-                Using Boxes As New Dialogs(New Action(Of Form)(
-                    Sub(Options)
-                        CType(Options, LiftTest.dlgOptions).cbUnits.SelectedItem = "lb"
-                        CType(Options, LiftTest.dlgOptions).OK_Button.PerformClick()
-                    End Sub))
-                    Main.OptionsToolStripMenuItem.PerformClick()
-                End Using
+            Sub(Main, Boxes)
+                Boxes.Reply(Units("lb", "OK_Button"), Units("kg", "Cancel_Button"))
+                Main.OptionsToolStripMenuItem.PerformClick()
                 Assert.Equal("lb", LiftTest.My.Settings.Units)
                 Assert.Equal("lb", Main.lblSwlUnits.Text)
 
-                Using Boxes As New Dialogs(New Action(Of Form)(
-                    Sub(Options)
-                        CType(Options, LiftTest.dlgOptions).cbUnits.SelectedItem = "kg"
-                        CType(Options, LiftTest.dlgOptions).Cancel_Button.PerformClick()
-                    End Sub))
-                    Main.OptionsToolStripMenuItem.PerformClick()
-                End Using
+                Main.OptionsToolStripMenuItem.PerformClick()
                 Assert.Equal("lb", LiftTest.My.Settings.Units)
+                Assert.Empty(Boxes.Seen)
             End Sub)
         LiftTest.My.Settings.Units = "kg"
     End Sub
@@ -64,15 +63,14 @@ Public Class WindowTests
     Public Sub AboutShowsTheProductAndVersion()
         Dim Shown As String = ""
         WithForm(
-            Sub(Main)
-                Using Boxes As New Dialogs(New Action(Of Form)(
+            Sub(Main, Boxes)
+                Boxes.Reply(New Action(Of Form)(
                     Sub(About)
                         Dim Box = CType(About, LiftTest.AboutBox1)
                         Shown = Box.lblProductName.Text & " " & Box.lblVersion.Text
                         Box.OKButton.PerformClick()
                     End Sub))
-                    Main.AboutToolStripMenuItem.PerformClick()
-                End Using
+                Main.AboutToolStripMenuItem.PerformClick()
             End Sub)
         Assert.Equal("LiftTest Version 1.0.0.0", Shown)
     End Sub
