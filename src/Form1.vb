@@ -569,6 +569,7 @@ Public Class Form1
 
         cbUsePIN.Enabled = True
         tbPIN.Enabled = True
+        cbOverloadEnable.Enabled = True
 
         CheckParameters()
 
