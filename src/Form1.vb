@@ -1994,14 +1994,14 @@ Public Class Form1
                 Dim NuRecord As DataRow = Me.EventData.Tables("Events").NewRow
 
 
-                ' Bytes 1 to 3 are BCD day, month and year. They are built as year/month/day for
-                ' CDate. If parsing fails, the raw string is kept.
+                ' Bytes 1 to 3 are BCD day, month and year. They are built as day/month/year, the
+                ' order CDate reads dates in. If parsing fails, the raw string is kept.
                 Dim EventTime As String = ""
 
                 ' Convert the time and date into a date format
-                EventTime &= Format(Records(I)(3), "X") & "/" ' Year
+                EventTime &= Records(I)(1) \ 16 & (Records(I)(1) And 15) & "/" ' Day
                 EventTime &= Records(I)(2) \ 16 & (Records(I)(2) And 15) & "/" ' Month
-                EventTime &= Records(I)(1) \ 16 & (Records(I)(1) And 15) ' Day
+                EventTime &= Format(Records(I)(3), "X") ' Year
 
                 Try
                     Dim Result As Date = CDate(EventTime)
