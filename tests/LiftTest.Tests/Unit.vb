@@ -64,6 +64,16 @@ Public Class Unit
     End Sub
 
     ''' <summary>
+    ''' Picks the stand-in's port on Form1 and connects, as a user does.
+    ''' </summary>
+    Public Shared Sub Connect(ByVal Main As LiftTest.Form1)
+        LiftTest.My.Settings.AutoCommPort = False
+        Main.cbCommPort.SelectedItem = PORT
+        Main.btnConnect.PerformClick()
+        Assert.Equal("Disconnect", Main.btnConnect.Text)
+    End Sub
+
+    ''' <summary>
     ''' A .BIN event log of 32-byte records: each given record's bytes, the rest zero.
     ''' </summary>
     Public Shared Function LogFile(ByVal ParamArray Records()() As Byte) As String

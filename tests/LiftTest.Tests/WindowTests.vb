@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1, 11 and 12 without a unit: the main window, Options and About.
+''' Jobs 1 and 12 without a unit: the main window and About.
 ''' </summary>
 Public Class WindowTests
 
@@ -33,30 +33,6 @@ Public Class WindowTests
         Dim Loaded As New LiftTest.My.MySettings()
         Assert.Equal("/dev/ttyUSB0", Loaded.CommPort)
         Assert.Equal("kg", Loaded.Units)
-    End Sub
-
-    Shared Function Units(ByVal Choice As String, ByVal Button As String) As Action(Of Form)
-        Return Sub(Options)
-                   CType(Options, LiftTest.dlgOptions).cbUnits.SelectedItem = Choice
-                   CType(Options.Controls(Button), Button).PerformClick()
-               End Sub
-    End Function
-
-    <Fact>
-    Public Sub OptionsChangesTheUnitsShown()
-        LiftTest.My.Settings.Units = "kg"
-        WithForm(
-            Sub(Main, Boxes)
-                Boxes.Reply(Units("lb", "OK_Button"), Units("kg", "Cancel_Button"))
-                Main.OptionsToolStripMenuItem.PerformClick()
-                Assert.Equal("lb", LiftTest.My.Settings.Units)
-                Assert.Equal("lb", Main.lblSwlUnits.Text)
-
-                Main.OptionsToolStripMenuItem.PerformClick()
-                Assert.Equal("lb", LiftTest.My.Settings.Units)
-                Assert.Empty(Boxes.Seen)
-            End Sub)
-        LiftTest.My.Settings.Units = "kg"
     End Sub
 
     <Fact>
