@@ -1513,7 +1513,7 @@ Public Class Form1
 
                 Case 0 ' Start
 
-                    If cbSWL.SelectedIndex <= 0 OrElse cbSWL.SelectedItem = "" Then
+                    If cbSWL.SelectedIndex < 0 OrElse cbSWL.SelectedItem = "" Then
                         ErrorBox("Please select a valid SWL")
 
                     Else
