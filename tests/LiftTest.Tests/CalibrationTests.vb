@@ -23,6 +23,7 @@ Public Class CalibrationTests
                     Main.TabControl1.TabPages.Add(Main.TabCalibration)
                     Main.TabControl1.SelectedTab = Main.TabCalibration
 
+                    Main.cbSWL.SelectedItem = "100"
                     Main.cbWeight.SelectedItem = "110"
                     NextStep(Main, "Please remove any weight, put unit into RUN mode")
                     Stand.Send("run")
@@ -35,19 +36,19 @@ Public Class CalibrationTests
 
                     ' Zero 50 and 110 kg at 270 give 32768 * 110 / 220; the other rows follow.
                     Dim Record() As Byte = Stand.Written(16)(&H7800)
-                    Assert.Equal({50, 16384}, Words(Record, 0, 2))
+                    Assert.Equal({50, 16384, 100}, Words(Record, 0, 3))
                     Assert.Equal({0, 16384, 50,
                                   50, 16384, 150, 110, 16384, 270, 165, 16384, 380, 220, 16384, 490, 250, 16384, 550},
                                  Words(Record, 26, 18))
                     Assert.Equal("Zero Offset = 50", Main.lblZeroOffset.Text)
                     Assert.Equal(&H400, Words(Record, 12, 1)(0))
 
-                    ' Overload on: the trip point is the A/D of the row at 110% of the SWL.
+                    ' Overload on: the trip point is the A/D of the row at 110% of the SWL, 110 kg.
                     Main.TabControl1.SelectedTab = Main.TabDetails
                     Main.cbOverloadEnable.Checked = True
                     Main.btnSwlSet.PerformClick()
-                    Assert.Equal(490, Words(Stand.Written(16)(&H7800), 12, 1)(0))
-                    Assert.Equal("Overload = 490", Main.lblOverload.Text)
+                    Assert.Equal(270, Words(Stand.Written(16)(&H7800), 12, 1)(0))
+                    Assert.Equal("Overload = 270", Main.lblOverload.Text)
 
                     ' Starting again takes the overload off; Cancel puts it back.
                     Main.TabControl1.SelectedTab = Main.TabCalibration
@@ -59,7 +60,7 @@ Public Class CalibrationTests
                     Assert.StartsWith("Calibration cancelled", Main.tbCalibrate.Text)
                     Stand.Send("setup")
                     NextStep(Main, "Click START")
-                    Assert.Equal(490, Words(Stand.Written(16)(&H7800), 12, 1)(0))
+                    Assert.Equal(270, Words(Stand.Written(16)(&H7800), 12, 1)(0))
                     Assert.Equal({"Do you want to clear any existing calibration data and re-calibrate?", "Cancel calibration?"}, Boxes.Seen)
                 End Sub)
         End Using
