@@ -1906,6 +1906,9 @@ Public Class Form1
 
     Sub InitEventData()
 
+        ' Mono's grid sizes the columns it is dropping unless they fill, and fails when the Day
+        ' view sized them to their cells.
+        dgEvents.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         dgEvents.DataMember = Nothing
 
         EventData = New DataSet()
