@@ -66,6 +66,7 @@ Public Class ParameterTests
             WithForm(
                 Sub(Main, Boxes)
                     Unit.Connect(Main)
+                    Main.cbEventType.SelectedItem = "Day"
                     Boxes.Reply(Units("lb", "OK_Button"), Units("kg", "Cancel_Button"))
                     Main.OptionsToolStripMenuItem.PerformClick()
                     Assert.Equal("lb", LiftTest.My.Settings.Units)
@@ -74,7 +75,6 @@ Public Class ParameterTests
                     Assert.Equal("440", Main.cbSWL.SelectedItem)
                     Assert.Equal("lb", Main.lblSwlUnits.Text)
                     Assert.Equal({"0", "110", "243", "364", "485", "550"}, ConnectTests.Column(Main.dgWeights, "Weight"))
-                    Main.cbEventType.SelectedItem = "Day"
                     Assert.Equal({"11025", "22050", "33075"}, ConnectTests.Column(Main.dgEvents, "lb Secs"))
                     Assert.Equal({"397", "440", "440"}, ConnectTests.Column(Main.dgEvents, "lb Peak"))
 

@@ -20,7 +20,7 @@ Public Module Ui
                         Try
                             Job(Main, Boxes)
                         Finally
-                            Main.Close()
+                            If Not Main.IsDisposed Then Main.Close()
                             Pump(100)
                         End Try
                     End Using

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1 and 12 without a unit: the main window and About.
+''' Jobs 1, 12 and 13: the main window, About and Exit.
 ''' </summary>
 Public Class WindowTests
 
@@ -49,6 +49,19 @@ Public Class WindowTests
                 Main.AboutToolStripMenuItem.PerformClick()
             End Sub)
         Assert.Equal("LiftTest Version 1.0.0.0", Shown)
+    End Sub
+
+    <Fact>
+    Public Sub ExitClosesTheWindowAndThePort()
+        Using Stand As New Unit()
+            WithForm(
+                Sub(Main, Boxes)
+                    Unit.Connect(Main)
+                    Main.ExitToolStripMenuItem.PerformClick()
+                    Assert.True(Main.IsDisposed)
+                    Assert.False(Comms.CommsIsOpen())
+                End Sub)
+        End Using
     End Sub
 
 End Class
