@@ -4,7 +4,7 @@
 Public Class CalibrationTests
 
     Shared Function Words(ByVal Record() As Byte, ByVal Index As Integer, ByVal Count As Integer) As Integer()
-        Return Enumerable.Range(0, Count).Select(Function(I) Record(Index + I * 2) + Record(Index + I * 2 + 1) * 256).ToArray()
+        Return Enumerable.Range(0, Count).Select(Function(I) ParameterTests.Word(Record, Index + I * 2)).ToArray()
     End Function
 
     Shared Sub NextStep(ByVal Main As LiftTest.Form1, ByVal Prompt As String, Optional ByVal Seconds As Double = 1)
@@ -41,13 +41,13 @@ Public Class CalibrationTests
                                   50, 16384, 150, 110, 16384, 270, 165, 16384, 380, 220, 16384, 490, 250, 16384, 550},
                                  Words(Record, 26, 18))
                     Assert.Equal("Zero Offset = 50", Main.lblZeroOffset.Text)
-                    Assert.Equal(&H400, Words(Record, 12, 1)(0))
+                    Assert.Equal(&H400, ParameterTests.Word(Record, 12))
 
                     ' Overload on: the trip point is the A/D of the row at 110% of the SWL, 110 kg.
                     Main.TabControl1.SelectedTab = Main.TabDetails
                     Main.cbOverloadEnable.Checked = True
                     Main.btnSwlSet.PerformClick()
-                    Assert.Equal(270, Words(Stand.Written(16)(&H7800), 12, 1)(0))
+                    Assert.Equal(270, ParameterTests.Word(Stand.Written(16)(&H7800), 12))
                     Assert.Equal("Overload = 270", Main.lblOverload.Text)
 
                     ' Starting again takes the overload off; Cancel puts it back.
@@ -55,12 +55,12 @@ Public Class CalibrationTests
                     Main.cbWeight.SelectedItem = "110"
                     Boxes.Reply(DialogResult.No, DialogResult.Yes)
                     NextStep(Main, "Please remove any weight")
-                    Assert.Equal(&H400, Words(Stand.Written(16)(&H7800), 12, 1)(0))
+                    Assert.Equal(&H400, ParameterTests.Word(Stand.Written(16)(&H7800), 12))
                     Main.btnCalCancel.PerformClick()
                     Assert.StartsWith("Calibration cancelled", Main.tbCalibrate.Text)
                     Stand.Send("setup")
                     NextStep(Main, "Click START")
-                    Assert.Equal(270, Words(Stand.Written(16)(&H7800), 12, 1)(0))
+                    Assert.Equal(270, ParameterTests.Word(Stand.Written(16)(&H7800), 12))
                     Assert.Equal({"Do you want to clear any existing calibration data and re-calibrate?", "Cancel calibration?"}, Boxes.Seen)
                 End Sub)
         End Using

@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class ParameterTests
 
-    Shared Function Word(ByVal Record() As Byte, ByVal Index As Integer) As Integer
+    Public Shared Function Word(ByVal Record() As Byte, ByVal Index As Integer) As Integer
         Return Record(Index) + Record(Index + 1) * 256
     End Function
 
